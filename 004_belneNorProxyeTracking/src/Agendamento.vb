@@ -6,57 +6,57 @@ Imports belneNor.Infra.IO
 ''' </summary>
 Public Class Agendamento
 
-    Public Function CadastraAgendamentoIMP(pAgendamento As String) As StatusRetorno
+    Public Function CadastraAgendamentoIMP(pAgendamento As String) As StatusRetornoTrace
 
         Dim Agendamento As New WSAgenda.AgendamentoClient
         ' This success value is overwritten in both the Try and the Catch, so callers get either
         ' the service's status or the failure below.
-        Dim StatusRetorno As New StatusRetorno(True, "Cadastrado com Sucesso!")
+        Dim StatusRetorno As New StatusRetornoTrace(True, "Cadastrado com Sucesso!")
         Dim Token As New Infra.Validacao.Token
 
         Try
 
             ' The token comes from a new Infra.Validacao.Token on every call, not from the caller.
-            StatusRetorno = New StatusRetorno(Agendamento.CadastraAgendamentoIMP(pAgendamento, Token.TK))
+            StatusRetorno = New StatusRetornoTrace(Agendamento.CadastraAgendamentoIMP(pAgendamento, Token.TK))
 
         Catch ex As Exception
             ' Any exception, including timeouts and transport errors, comes back as a failed
             ' status carrying its message instead of being thrown.
-            StatusRetorno = New StatusRetorno(False, ex.Message)
+            StatusRetorno = New StatusRetornoTrace(False, ex.Message)
         End Try
         Return StatusRetorno
 
     End Function
 
-    Public Function CadastraAgendamentoEXP(pAgendamento As String) As StatusRetorno
+    Public Function CadastraAgendamentoEXP(pAgendamento As String) As StatusRetornoTrace
 
         Dim Agendamento As New WSAgenda.AgendamentoClient
-        Dim StatusRetorno As New StatusRetorno(True, "Cadastrado com Sucesso!")
+        Dim StatusRetorno As New StatusRetornoTrace(True, "Cadastrado com Sucesso!")
         Dim Token As New Infra.Validacao.Token
 
         Try
 
-            StatusRetorno = New StatusRetorno(Agendamento.CadastraAgendamentoEXP(pAgendamento, Token.TK))
+            StatusRetorno = New StatusRetornoTrace(Agendamento.CadastraAgendamentoEXP(pAgendamento, Token.TK))
 
         Catch ex As Exception
-            StatusRetorno = New StatusRetorno(False, ex.Message)
+            StatusRetorno = New StatusRetornoTrace(False, ex.Message)
         End Try
         Return StatusRetorno
 
     End Function
 
-    Public Function CadastraContainerOUT(pContainer As String) As StatusRetorno
+    Public Function CadastraContainerOUT(pContainer As String) As StatusRetornoTrace
 
         Dim Agendamento As New WSAgenda.AgendamentoClient
-        Dim StatusRetorno As New StatusRetorno(True, "Cadastrado com Sucesso!")
+        Dim StatusRetorno As New StatusRetornoTrace(True, "Cadastrado com Sucesso!")
         Dim Token As New Infra.Validacao.Token
 
         Try
 
-            StatusRetorno = New StatusRetorno(Agendamento.CadastraContainerOUT(pContainer, Token.TK))
+            StatusRetorno = New StatusRetornoTrace(Agendamento.CadastraContainerOUT(pContainer, Token.TK))
 
         Catch ex As Exception
-            StatusRetorno = New StatusRetorno(False, ex.Message)
+            StatusRetorno = New StatusRetornoTrace(False, ex.Message)
         End Try
         Return StatusRetorno
 
@@ -66,7 +66,7 @@ Public Class Agendamento
     ''' Unlike the other methods, this one has no Try, so service and connection exceptions reach
     ''' the caller.
     ''' </summary>
-    Public Function BuscaAgendamentoSalvo(Container As String, CNPJTransportadora As String) As StatusRetorno
+    Public Function BuscaAgendamentoSalvo(Container As String, CNPJTransportadora As String) As StatusRetornoTrace
 
         Dim WS As New WSAgenda.AgendamentoClient
         Dim Agendamento As New agPreAgendamento
@@ -76,35 +76,35 @@ Public Class Agendamento
 
     End Function
 
-    Public Function CadastraPreAgendamentoIMP(pPreAgendamento As String) As StatusRetorno
+    Public Function CadastraPreAgendamentoIMP(pPreAgendamento As String) As StatusRetornoTrace
 
         Dim Agendamento As New WSAgenda.AgendamentoClient
-        Dim StatusRetorno As New StatusRetorno(True, "Cadastrado com Sucesso!")
+        Dim StatusRetorno As New StatusRetornoTrace(True, "Cadastrado com Sucesso!")
         Dim Token As New Infra.Validacao.Token
 
         Try
 
-            StatusRetorno = New StatusRetorno(Agendamento.CadastraPreAgendamentoIMP(pPreAgendamento, Token.TK))
+            StatusRetorno = New StatusRetornoTrace(Agendamento.CadastraPreAgendamentoIMP(pPreAgendamento, Token.TK))
 
         Catch ex As Exception
-            StatusRetorno = New StatusRetorno(False, ex.Message)
+            StatusRetorno = New StatusRetornoTrace(False, ex.Message)
         End Try
         Return StatusRetorno
 
     End Function
 
-    Public Function BuscaStatusAgendamento(pPreAgendamento As String) As StatusRetorno
+    Public Function BuscaStatusAgendamento(pPreAgendamento As String) As StatusRetornoTrace
 
         Dim Agendamento As New WSAgenda.AgendamentoClient
-        Dim StatusRetorno As New StatusRetorno(True, "Cadastrado com Sucesso!")
+        Dim StatusRetorno As New StatusRetornoTrace(True, "Cadastrado com Sucesso!")
         Dim Token As New Infra.Validacao.Token
 
         Try
 
-            StatusRetorno = New StatusRetorno(Agendamento.BuscaStatusAgendamento(pPreAgendamento, Token.TK))
+            StatusRetorno = New StatusRetornoTrace(Agendamento.BuscaStatusAgendamento(pPreAgendamento, Token.TK))
 
         Catch ex As Exception
-            StatusRetorno = New StatusRetorno(False, ex.Message)
+            StatusRetorno = New StatusRetornoTrace(False, ex.Message)
         End Try
         Return StatusRetorno
 
@@ -137,10 +137,10 @@ Public Class Agendamento
     End Function
 
 
-    Public Function ListaCPFMotorista(Transp_CNPJ As String, obj As String) As StatusRetorno
+    Public Function ListaCPFMotorista(Transp_CNPJ As String, obj As String) As StatusRetornoTrace
 
         Dim WS As New WSAgenda.AgendamentoClient
-        Dim SR As New StatusRetorno(True, "")
+        Dim SR As New StatusRetornoTrace(True, "")
 
         Try
             If Infra.Crypto.Criptografia.ValidaToken(obj) = False Then
@@ -161,10 +161,10 @@ Public Class Agendamento
     End Function
 
 
-    Public Function ListaAgendamentoTransportadora(Transp_CNPJ As String, obj As String) As StatusRetorno
+    Public Function ListaAgendamentoTransportadora(Transp_CNPJ As String, obj As String) As StatusRetornoTrace
 
         Dim WS As New WSAgenda.AgendamentoClient
-        Dim SR As New StatusRetorno(True, "")
+        Dim SR As New StatusRetornoTrace(True, "")
 
         Try
             If Infra.Crypto.Criptografia.ValidaToken(obj) = False Then

@@ -69,11 +69,11 @@ Public Class AgendamentoClient
         Return MyBase.Channel.DoWorkAsync
     End Function
     
-    Public Function CadastraAgendamentoEXP(ByVal Agendamento As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.CadastraAgendamentoEXP
+    Public Function CadastraAgendamentoEXP(ByVal Agendamento As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.CadastraAgendamentoEXP
         Return MyBase.Channel.CadastraAgendamentoEXP(Agendamento, obj)
     End Function
     
-    Public Function CadastraAgendamentoEXPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.CadastraAgendamentoEXPAsync
+    Public Function CadastraAgendamentoEXPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.CadastraAgendamentoEXPAsync
         Return MyBase.Channel.CadastraAgendamentoEXPAsync(Agendamento, obj)
     End Function
     
@@ -81,59 +81,59 @@ Public Class AgendamentoClient
     ''' Every operation takes the access token as its last argument, obj, and passes it on
     ''' unchanged.
     ''' </summary>
-    Public Function CadastraAgendamentoIMP(ByVal Agendamento As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.CadastraAgendamentoIMP
+    Public Function CadastraAgendamentoIMP(ByVal Agendamento As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.CadastraAgendamentoIMP
         Return MyBase.Channel.CadastraAgendamentoIMP(Agendamento, obj)
     End Function
     
-    Public Function CadastraAgendamentoIMPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.CadastraAgendamentoIMPAsync
+    Public Function CadastraAgendamentoIMPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.CadastraAgendamentoIMPAsync
         Return MyBase.Channel.CadastraAgendamentoIMPAsync(Agendamento, obj)
     End Function
 
-    Public Function CadastraPreAgendamentoIMP(ByVal preAgendamento As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.CadastraPreAgendamentoIMP
+    Public Function CadastraPreAgendamentoIMP(ByVal preAgendamento As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.CadastraPreAgendamentoIMP
         Return MyBase.Channel.CadastraPreAgendamentoIMP(preAgendamento, obj)
     End Function
 
-    Public Function CadastraPreAgendamentoIMPAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.CadastraPreAgendamentoIMPAsync
+    Public Function CadastraPreAgendamentoIMPAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.CadastraPreAgendamentoIMPAsync
         Return MyBase.Channel.CadastraPreAgendamentoIMPAsync(preAgendamento, obj)
     End Function
 
-    Public Function CadastraContainerOUT(ByVal Container As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.CadastraContainerOUT
+    Public Function CadastraContainerOUT(ByVal Container As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.CadastraContainerOUT
         Return MyBase.Channel.CadastraContainerOUT(Container, obj)
     End Function
     
-    Public Function CadastraContainerOUTAsync(ByVal Container As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.CadastraContainerOUTAsync
+    Public Function CadastraContainerOUTAsync(ByVal Container As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.CadastraContainerOUTAsync
         Return MyBase.Channel.CadastraContainerOUTAsync(Container, obj)
     End Function
     
-    Public Function BuscaAgendamentoSalvo(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.BuscaAgendamentoSalvo
+    Public Function BuscaAgendamentoSalvo(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.BuscaAgendamentoSalvo
         Return MyBase.Channel.BuscaAgendamentoSalvo(Container, CNPJTransportadora, obj)
     End Function
     
-    Public Function BuscaAgendamentoSalvoAsync(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.BuscaAgendamentoSalvoAsync
+    Public Function BuscaAgendamentoSalvoAsync(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.BuscaAgendamentoSalvoAsync
         Return MyBase.Channel.BuscaAgendamentoSalvoAsync(Container, CNPJTransportadora, obj)
     End Function
     
-    Public Function ListaCPFMotorista(ByVal CNPJTransportadora As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.ListaCPFMotorista
+    Public Function ListaCPFMotorista(ByVal CNPJTransportadora As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.ListaCPFMotorista
         Return MyBase.Channel.ListaCPFMotorista(CNPJTransportadora, obj)
     End Function
     
-    Public Function ListaCPFMotoristaAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.ListaCPFMotoristaAsync
+    Public Function ListaCPFMotoristaAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.ListaCPFMotoristaAsync
         Return MyBase.Channel.ListaCPFMotoristaAsync(CNPJTransportadora, obj)
     End Function
     
-    Public Function ListaAgendamentoTransp(ByVal CNPJTransportadora As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.ListaAgendamentoTransp
+    Public Function ListaAgendamentoTransp(ByVal CNPJTransportadora As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.ListaAgendamentoTransp
         Return MyBase.Channel.ListaAgendamentoTransp(CNPJTransportadora, obj)
     End Function
     
-    Public Function ListaAgendamentoTranspAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.ListaAgendamentoTranspAsync
+    Public Function ListaAgendamentoTranspAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.ListaAgendamentoTranspAsync
         Return MyBase.Channel.ListaAgendamentoTranspAsync(CNPJTransportadora, obj)
     End Function
     
-    Public Function BuscaStatusAgendamento(ByVal preAgendamento As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.BuscaStatusAgendamento
+    Public Function BuscaStatusAgendamento(ByVal preAgendamento As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.BuscaStatusAgendamento
         Return MyBase.Channel.BuscaStatusAgendamento(preAgendamento, obj)
     End Function
     
-    Public Function BuscaStatusAgendamentoAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.BuscaStatusAgendamentoAsync
+    Public Function BuscaStatusAgendamentoAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.BuscaStatusAgendamentoAsync
         Return MyBase.Channel.BuscaStatusAgendamentoAsync(preAgendamento, obj)
     End Function
     
@@ -145,11 +145,11 @@ Public Class AgendamentoClient
         Return MyBase.Channel.BuscaMotoristaAsync(CPF, obj)
     End Function
     
-    Public Function BuscaFeriados(ByVal CNPJ As String, ByVal obj As String) As StatusRetorno Implements IAgendamento.BuscaFeriados
+    Public Function BuscaFeriados(ByVal CNPJ As String, ByVal obj As String) As StatusRetornoTrace Implements IAgendamento.BuscaFeriados
         Return MyBase.Channel.BuscaFeriados(CNPJ, obj)
     End Function
     
-    Public Function BuscaFeriadosAsync(ByVal CNPJ As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetorno) Implements IAgendamento.BuscaFeriadosAsync
+    Public Function BuscaFeriadosAsync(ByVal CNPJ As String, ByVal obj As String) As System.Threading.Tasks.Task(Of StatusRetornoTrace) Implements IAgendamento.BuscaFeriadosAsync
         Return MyBase.Channel.BuscaFeriadosAsync(CNPJ, obj)
     End Function
     

@@ -31,60 +31,60 @@ Namespace WSAgenda
         ''' request body, so renaming Agendamento or obj changes the message the service receives.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraAgendamentoEXP", ReplyAction:="http://tempuri.org/IAgendamento/CadastraAgendamentoEXPResponse")>  _
-        Function CadastraAgendamentoEXP(ByVal Agendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function CadastraAgendamentoEXP(ByVal Agendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         ''' <summary>
         ''' The returned Task faults with the same exceptions the synchronous call would throw, such
         ''' as a FaultException or a TimeoutException, so awaiting code needs the same handling.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraAgendamentoEXP", ReplyAction:="http://tempuri.org/IAgendamento/CadastraAgendamentoEXPResponse")>  _
-        Function CadastraAgendamentoEXPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function CadastraAgendamentoEXPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraAgendamentoIMP", ReplyAction:="http://tempuri.org/IAgendamento/CadastraAgendamentoIMPResponse")>  _
-        Function CadastraAgendamentoIMP(ByVal Agendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function CadastraAgendamentoIMP(ByVal Agendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraAgendamentoIMP", ReplyAction:="http://tempuri.org/IAgendamento/CadastraAgendamentoIMPResponse")>  _
-        Function CadastraAgendamentoIMPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function CadastraAgendamentoIMPAsync(ByVal Agendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraPreAgendamentoIMP", ReplyAction:="http://tempuri.org/IAgendamento/CadastraPreAgendamentoIMPResponse")>  _
-        Function CadastraPreAgendamentoIMP(ByVal preAgendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function CadastraPreAgendamentoIMP(ByVal preAgendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraPreAgendamentoIMP", ReplyAction:="http://tempuri.org/IAgendamento/CadastraPreAgendamentoIMPResponse")>  _
-        Function CadastraPreAgendamentoIMPAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function CadastraPreAgendamentoIMPAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraContainerOUT", ReplyAction:="http://tempuri.org/IAgendamento/CadastraContainerOUTResponse")>  _
-        Function CadastraContainerOUT(ByVal Container As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function CadastraContainerOUT(ByVal Container As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/CadastraContainerOUT", ReplyAction:="http://tempuri.org/IAgendamento/CadastraContainerOUTResponse")>  _
-        Function CadastraContainerOUTAsync(ByVal Container As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function CadastraContainerOUTAsync(ByVal Container As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         ''' <summary>
         ''' The container and carrier CNPJ travel as plain strings. The contract checks neither
         ''' format nor length, so empty or malformed values are passed on for the service to judge.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/BuscaAgendamentoSalvo", ReplyAction:="http://tempuri.org/IAgendamento/BuscaAgendamentoSalvoResponse")>  _
-        Function BuscaAgendamentoSalvo(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function BuscaAgendamentoSalvo(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/BuscaAgendamentoSalvo", ReplyAction:="http://tempuri.org/IAgendamento/BuscaAgendamentoSalvoResponse")>  _
-        Function BuscaAgendamentoSalvoAsync(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function BuscaAgendamentoSalvoAsync(ByVal Container As String, ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/ListaCPFMotorista", ReplyAction:="http://tempuri.org/IAgendamento/ListaCPFMotoristaResponse")>  _
-        Function ListaCPFMotorista(ByVal CNPJTransportadora As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function ListaCPFMotorista(ByVal CNPJTransportadora As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/ListaCPFMotorista", ReplyAction:="http://tempuri.org/IAgendamento/ListaCPFMotoristaResponse")>  _
-        Function ListaCPFMotoristaAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function ListaCPFMotoristaAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/ListaAgendamentoTransp", ReplyAction:="http://tempuri.org/IAgendamento/ListaAgendamentoTranspResponse")>  _
-        Function ListaAgendamentoTransp(ByVal CNPJTransportadora As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function ListaAgendamentoTransp(ByVal CNPJTransportadora As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/ListaAgendamentoTransp", ReplyAction:="http://tempuri.org/IAgendamento/ListaAgendamentoTranspResponse")>  _
-        Function ListaAgendamentoTranspAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function ListaAgendamentoTranspAsync(ByVal CNPJTransportadora As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/BuscaStatusAgendamento", ReplyAction:="http://tempuri.org/IAgendamento/BuscaStatusAgendamentoResponse")>  _
-        Function BuscaStatusAgendamento(ByVal preAgendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function BuscaStatusAgendamento(ByVal preAgendamento As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/BuscaStatusAgendamento", ReplyAction:="http://tempuri.org/IAgendamento/BuscaStatusAgendamentoResponse")>  _
-        Function BuscaStatusAgendamentoAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function BuscaStatusAgendamentoAsync(ByVal preAgendamento As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         ''' <summary>
         ''' Unlike the StatusRetorno operations, this one and the other String-typed operations hand
@@ -97,10 +97,10 @@ Namespace WSAgenda
         Function BuscaMotoristaAsync(ByVal CPF As String, ByVal obj As String) As System.Threading.Tasks.Task(Of String)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/BuscaFeriados", ReplyAction:="http://tempuri.org/IAgendamento/BuscaFeriadosResponse")>  _
-        Function BuscaFeriados(ByVal CNPJ As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetorno
+        Function BuscaFeriados(ByVal CNPJ As String, ByVal obj As String) As belneNor.Infra.Common.StatusRetornoTrace
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/BuscaFeriados", ReplyAction:="http://tempuri.org/IAgendamento/BuscaFeriadosResponse")>  _
-        Function BuscaFeriadosAsync(ByVal CNPJ As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetorno)
+        Function BuscaFeriadosAsync(ByVal CNPJ As String, ByVal obj As String) As System.Threading.Tasks.Task(Of belneNor.Infra.Common.StatusRetornoTrace)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/IAgendamento/VerificaDeposito", ReplyAction:="http://tempuri.org/IAgendamento/VerificaDepositoResponse")>  _
         Function VerificaDeposito(ByVal CNPJ As String, ByVal TRANSP As String, ByVal obj As String) As String
