@@ -73,7 +73,7 @@ Public Class File
 #Region "Metodos Básicos"
 
     Public Shared Sub ApagaArquivo(ByVal pArquivo As String, Optional ByVal Dialog As FileIO.UIOption = FileIO.UIOption.OnlyErrorDialogs, Optional ByVal OpcaoReclycle As FileIO.RecycleOption = FileIO.RecycleOption.SendToRecycleBin)
-        My.Computer.FileSystem.DeleteFile(pArquivo, Dialog, OpcaoReclycle)
+        FileIO.FileSystem.DeleteFile(pArquivo, Dialog, OpcaoReclycle)
     End Sub
 
     Public Shared Function CopiaArquivo(pArquivo As String, pPastaOrigem As String, pPastaDestino As String) As Boolean
@@ -398,10 +398,10 @@ Public Class File
     ''' Resume re-runs the failed WriteAllText within the same call, so pErro keeps counting. The
     ''' write is retried up to 20 times, 100 ms apart, then dropped silently.
     ''' </summary>
-    Private Shared Sub GravaTextoConsoleThread()
+    Private Shared Sub GravaTextoConsoleThread(pDados As Object)
         On Error GoTo L0
         Dim pErro As Long = 0
-        My.Computer.FileSystem.WriteAllText(_NomeArquivoConsole, _TextoArquivoConsole, True)
+        My.Computer.FileSystem.WriteAllText(pDados(0), pDados(1), True)
         Exit Sub
 L0:
         pErro = pErro + 1
@@ -421,7 +421,8 @@ L0:
             Dim MyThread As New System.Threading.Thread(AddressOf GravaTextoConsoleThread)
             _NomeArquivoConsole = pArquivo
             _TextoArquivoConsole = pTexto
-            MyThread.Start()
+            ' The thread gets its own file and text, which later calls can't overwrite.
+            MyThread.Start({pArquivo, pTexto})
         End If
     End Sub
 
