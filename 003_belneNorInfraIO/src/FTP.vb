@@ -82,7 +82,8 @@ Public Class FTP
 
         ''' <summary>
         ''' Nome takes the first 23 characters as they stand, including any padding, and a shorter
-        ''' line is kept whole. Tamanho is set to -1 and Data is not touched. On Error Resume Next
+        ''' line is kept whole. Tamanho is the size field of a detailed (LIST) line, and -1 for a
+        ''' bare name line. Data is not touched. On Error Resume Next
         ''' ignores any error in here.
         ''' </summary>
         Public Sub AtualizaRegistro(ByVal pdados As String)
@@ -95,6 +96,9 @@ Public Class FTP
 
             _Nome = pNome
             _Tamanho = -1
+            ' A detailed line reads: permissions, links, owner, group, size, date (three fields), name.
+            Dim pCampos() As String = pLinha.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+            If pCampos.Length >= 9 Then _Tamanho = CLng(pCampos(4))
         End Sub
 
     End Structure
