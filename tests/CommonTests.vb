@@ -83,6 +83,13 @@ Public Class DepositoTests
     End Sub
 
     <Fact>
+    Public Sub TempoAteAJanela_HorasVoltamEm24()
+        Dim pDeposito As New agDeposito(CStr(New agDeposito() With {.FlagSucesso = True, .ProximaJanela = Now.AddHours(26)}.ToString))
+        Assert.Matches("^0[12]:", pDeposito.hrJanela)
+        Assert.Equal(Today, pDeposito.HorarioJanela.Date)
+    End Sub
+
+    <Fact>
     Public Sub RespostaComFalha_FicaFinalizadaComAMensagem()
         Dim pDeposito As New agDeposito(New Servico.RetornoDeposito With {.SUCCESS = False, .ERROR = "Depósito não encontrado", .ACESSADO = Now})
         Assert.False(pDeposito.DepositoValido)

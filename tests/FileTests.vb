@@ -157,12 +157,14 @@ Public Class ConsoleTests
     <Fact>
     Public Sub BackupConsole_MoveOsLogsAntigos()
         NovoConsole(0)
-        Dim pAntigo As String = Pasta & "/antigo.log"
+        Dim pAntigo As String = Pasta & "/Console_20210506.Log"
+        Dim pCopia As String = Pasta & "/LOGS/2021/5/6/Console_20210506.Log"
+        If IO.File.Exists(pCopia) Then IO.File.Delete(pCopia)
         File.CriaArquivo(pAntigo, "x")
         IO.File.SetLastWriteTime(pAntigo, New Date(2021, 5, 6))
         File.CriaArquivo(Pasta & "/novo.log", "y")
         File.BackupConsole()
-        Assert.True(File.ExisteArquivo(Pasta & "/LOGS/2021/5/6/antigo.log"))
+        Assert.True(File.ExisteArquivo(pCopia))
         Assert.False(File.ExisteArquivo(pAntigo))
         Assert.True(File.ExisteArquivo(Pasta & "/novo.log"))
     End Sub

@@ -67,12 +67,15 @@ Public Class FtpTests
         Assert.True(pFTP.DeleteArquivo())
         Assert.False(IO.File.Exists(Servidor.Raiz & "/pasta/a.txt"))
         Assert.False(pFTP.DeleteArquivo())
+        Assert.StartsWith("Delete com Erro!", pFTP.UltimaMensagem)
     End Sub
 
     <Fact>
     Public Sub UploadClient()
         IO.File.WriteAllText(Local & "/c.txt", "via client")
-        Cliente("c.txt").UploadClient()
+        Dim pFTP As FTP = Cliente("c.txt")
+        pFTP.UploadClient()
+        Assert.True(pFTP.FlagSucesso)
         Assert.Equal("via client", IO.File.ReadAllText(Servidor.Raiz & "/pasta/c.txt"))
     End Sub
 

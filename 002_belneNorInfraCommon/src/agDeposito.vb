@@ -147,7 +147,7 @@ Imports System.Runtime.Serialization
 
             _Seg = iDiff - (iMin * 60)
             _Min = iMin - (iHou * 60)
-            _Hou = iHou - (iHou \ 24 * 24)
+            _Hou = iHou - ((iHou \ 24) * 24)
 
         Catch ex As Exception
 

@@ -244,8 +244,7 @@ Public Class FTP
         Return request
     End Function
     ''' <summary>
-    ''' Passivo, Binario, KeepAlive and SSL are not applied here. Only a failure writes FlagSucesso
-    ''' and UltimaMensagem; on success they keep the values from the previous call.
+    ''' Passivo, Binario, KeepAlive and SSL are not applied here.
     ''' </summary>
     Public Sub UploadClient()
         Dim client As New System.Net.WebClient
@@ -254,6 +253,8 @@ Public Class FTP
             client.Credentials = New System.Net.NetworkCredential(_Usuario, _Senha)
 
             client.UploadFile(CaminhoArquivoServidor(), CaminhoArquivoLocal())
+            _FlagSucesso = True
+            _UltimaMensagem = "Upload Client com Sucesso!"
 
         Catch ex As Exception
             _FlagSucesso = False
@@ -455,7 +456,7 @@ Public Class FTP
             _UltimaMensagem = "Delete com Sucesso!"
         Catch ex As Exception
             _FlagSucesso = False
-            _UltimaMensagem = "Upload com Erro!" & vbCrLf & ex.Message
+            _UltimaMensagem = "Delete com Erro!" & vbCrLf & ex.Message
         End Try
         Return _FlagSucesso
     End Function

@@ -237,11 +237,12 @@ Public Class File
 
     ''' <summary>
     ''' A missing folder is created and yields an empty collection. Any exception yields Nothing.
+    ''' The name pattern matches without regard to case, as on Windows.
     ''' </summary>
     Public Shared Function ProcuraArquivosPasta(pArquivo As String, pDiretorio As String, pSubPastas As Boolean) As ReadOnlyCollection(Of String)
         Try
             CriaPasta(pDiretorio)
-            Return My.Computer.FileSystem.GetFiles(pDiretorio, IIf(pSubPastas, FileIO.SearchOption.SearchAllSubDirectories, FileIO.SearchOption.SearchTopLevelOnly), pArquivo)
+            Return New ReadOnlyCollection(Of String)(My.Computer.FileSystem.GetFiles(pDiretorio, IIf(pSubPastas, FileIO.SearchOption.SearchAllSubDirectories, FileIO.SearchOption.SearchTopLevelOnly)).Where(Function(f) Path.GetFileName(f).ToLower Like pArquivo.ToLower).ToList)
         Catch ex As Exception
 
         End Try
