@@ -98,6 +98,8 @@ Public Class DepositoTests
         Assert.Equal("Depósito não encontrado", pDeposito.Status)
         Assert.False(pDeposito.Aberto)
         Assert.True(pDeposito.Finalizado)
+        ' A reply without HORARIOS leaves no hours to read.
+        Assert.NotNull(New agDeposito(New With {.SUCCESS = True, .ERROR = "", .ACESSADO = Now}).hrJanela)
     End Sub
 
     <Fact>
@@ -107,6 +109,7 @@ Public Class DepositoTests
         Dim pDeposito As New agDeposito(pResposta)
         Assert.Equal(3, pDeposito.DaysOff)
         Assert.Equal(3, pDeposito.FusoHorario)
+        Assert.Equal(-3, New agDeposito(New Servico.RetornoDeposito With {.SUCCESS = True, .ACESSADO = Now.AddMinutes(-178)}).FusoHorario)
         pResposta.CONFIG = New Dictionary(Of String, Object) From {{"CONF_OFFSET_DIAS_AG", "x"}}
         Assert.Equal(0, New agDeposito(pResposta).DaysOff)
     End Sub
@@ -129,6 +132,12 @@ Public Class DepositoTests
         Assert.Equal(Today.AddHours(8.5), pHorario.InicioAM)
         Assert.Equal(Today.AddHours(11), pHorario.TerminoSab)
         Assert.Equal(Today, pHorario.TerminoPM)
+        Dim pSerializador As New Runtime.Serialization.DataContractSerializer(GetType(agDeposito))
+        Using pFluxo As New IO.MemoryStream()
+            pSerializador.WriteObject(pFluxo, New agDeposito() With {.Horarios = pHorario})
+            pFluxo.Position = 0
+            Assert.Equal("08:30", CType(pSerializador.ReadObject(pFluxo), agDeposito).Horarios.hrInicioAM)
+        End Using
         Dim pFeriado As New agFeriado()
         Assert.False(pFeriado.FeriadoHoje())
         pFeriado.Mes(Today.Month).Dias(Today.Day).Feriado = True

@@ -26,9 +26,8 @@ Imports System.Runtime.Serialization
     ''' reply wins over any hours. Without valid hours the fields keep their previous values.
     ''' </summary>
     Private Sub VerificaAberto()
-        ' The weekday comes from the local clock, while the time comparisons below use Agora,
-        ' shifted by FusoHorario.
-        Dim DiaSemana As DayOfWeek = Now.DayOfWeek
+        ' The weekday comes from Agora, like the time comparisons below, so it is the server's day.
+        Dim DiaSemana As DayOfWeek = Agora().DayOfWeek
         If Not FlagSucesso Then
             _Status = _Mensagem
             _Aberto = False
@@ -232,8 +231,8 @@ Imports System.Runtime.Serialization
     End Property
 
     ''' <summary>
-    ''' Text form of Acessado, which carries it through JSON since Acessado has no getter. The
-    ''' setter converts the text to a date using the current culture.
+    ''' Text form of Acessado, which carries it through JSON and data contracts since Acessado has no
+    ''' getter. The setter converts the text to a date using the current culture.
     ''' </summary>
     <DataMember()> Public Property dtAcessado As String
         Get
@@ -245,7 +244,7 @@ Imports System.Runtime.Serialization
         End Set
     End Property
 
-    <DataMember()> Public WriteOnly Property Acessado As Date
+    Public WriteOnly Property Acessado As Date
         Set(value As Date)
             _Acessado = value
         End Set
@@ -329,7 +328,6 @@ Imports System.Runtime.Serialization
     ''' Remaining time until ProximaJanela, expressed as a time of day on today's date. For example,
     ''' 1 h 2 min 5 s left gives today at 01:02:05. Each read re-evaluates the open state.
     ''' </summary>
-    <DataMember()>
     Public ReadOnly Property HorarioJanela As Date
         Get
             MontaHoraFaltante()
@@ -347,7 +345,6 @@ Imports System.Runtime.Serialization
     ''' <summary>
     ''' Remaining time as "hh:mm:ss" text, e.g. "01:02:05", recomputed on each read.
     ''' </summary>
-    <DataMember()>
     Public ReadOnly Property hrJanela As String
         Get
             MontaHoraFaltante()
@@ -366,10 +363,9 @@ Imports System.Runtime.Serialization
             _FlagSucesso = .SUCCESS
             _Mensagem = .ERROR
             _Acessado = .ACESSADO
-            ' Whole hours between local time and the server's ACESSADO, rounded up when more than
-            ' 10 minutes remain: 185 min gives 3, and 178 gives 3. When the server is behind, the
-            ' remainder is negative, so -178 gives -2.
-            _FusoHorario = (DateDiff(DateInterval.Minute, Now(), _Acessado) \ 60) + IIf((DateDiff(DateInterval.Minute, Now(), _Acessado) Mod 60) > 10, 1, 0)
+            ' Whole hours between local time and the server's ACESSADO, rounded away from zero when
+            ' more than 10 minutes remain: 185 min gives 3, 178 gives 3, and -178 gives -3.
+            _FusoHorario = (DateDiff(DateInterval.Minute, Now(), _Acessado) \ 60) + IIf((DateDiff(DateInterval.Minute, Now(), _Acessado) Mod 60) > 10, 1, IIf((DateDiff(DateInterval.Minute, Now(), _Acessado) Mod 60) < -10, -1, 0))
             If (.Config IsNot Nothing) Then
                 _DaysOff = FormataDayOFF(.CONFIG)
                 _Status = "OK"
@@ -377,12 +373,12 @@ Imports System.Runtime.Serialization
             End If
             _Feriados = MontaFeriados(.FERIADOS)
             If (.HORARIOS IsNot Nothing) Then
-                ' Must be set before VerificaAberto, which does nothing without it. FlagSucesso
-                ' and FusoHorario, set above, are also read there.
-                _HorariosValido = True
+                ' Must be set before VerificaAberto, which does nothing without it, and only when
+                ' the hours were built. FlagSucesso and FusoHorario, set above, are also read there.
                 DepositoValido = True
                 _Status = "OK"
                 _Horarios = New agHorario(.HORARIOS)
+                _HorariosValido = _Horarios IsNot Nothing
                 VerificaAberto()
             End If
             ' Set once the reply is processed, whichever members were present.

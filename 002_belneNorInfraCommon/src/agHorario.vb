@@ -2,7 +2,8 @@ Imports System.Runtime.Serialization
 
 ''' <summary>
 ''' Opening hours kept as "hours:minutes" text in the hr* properties. The Date properties are
-''' derived on each read against today's date, so they follow the current day.
+''' derived on each read against today's date, so they follow the current day, and only the hr*
+''' properties are data members.
 ''' </summary>
 <DataContract()> Public Class agHorario
 
@@ -66,37 +67,37 @@ Imports System.Runtime.Serialization
     End Sub
 
 
-    <DataMember()> Public ReadOnly Property InicioAM As Date
+    Public ReadOnly Property InicioAM As Date
         Get
             Return ConverteData(_hrInicioAM)
         End Get
     End Property
 
-    <DataMember()> Public ReadOnly Property TerminoAM As Date
+    Public ReadOnly Property TerminoAM As Date
         Get
             Return ConverteData(_hrTerminoAM)
         End Get
     End Property
 
-    <DataMember()> Public ReadOnly Property InicioPM As Date
+    Public ReadOnly Property InicioPM As Date
         Get
             Return ConverteData(_hrInicioPM)
         End Get
     End Property
 
-    <DataMember()> Public ReadOnly Property TerminoPM As Date
+    Public ReadOnly Property TerminoPM As Date
         Get
             Return ConverteData(_hrTerminoPM)
         End Get
     End Property
 
-    <DataMember()> Public ReadOnly Property InicioSab As Date
+    Public ReadOnly Property InicioSab As Date
         Get
             Return ConverteData(_hrInicioSab)
         End Get
     End Property
 
-    <DataMember()> Public ReadOnly Property TerminoSab As Date
+    Public ReadOnly Property TerminoSab As Date
         Get
             Return ConverteData(_hrTerminoSab)
         End Get
