@@ -64,6 +64,10 @@ Public Class FtpTests
         pFTP.Download()
         Assert.True(pFTP.FlagSucesso, pFTP.UltimaMensagem)
         Assert.Equal("conteudo a", IO.File.ReadAllText(Local & "/a.txt"))
+        Dim pBytes As Byte() = {0, 200, 255, 13, 10, 195}
+        IO.File.WriteAllBytes(Servidor.Raiz & "/pasta/b.dat", pBytes)
+        Cliente("b.dat").Download()
+        Assert.Equal(pBytes, IO.File.ReadAllBytes(Local & "/b.dat"))
         Assert.True(pFTP.DeleteArquivo())
         Assert.False(IO.File.Exists(Servidor.Raiz & "/pasta/a.txt"))
         Assert.False(pFTP.DeleteArquivo())
@@ -80,18 +84,22 @@ Public Class FtpTests
     End Sub
 
     <Fact>
-    Public Sub Listar_DoisArquivosEPastaVazia()
+    Public Sub Listar_ArquivosPastaVaziaESemServidor()
         IO.File.WriteAllText(Servidor.Raiz & "/pasta/x1.txt", "1")
-        IO.File.WriteAllText(Servidor.Raiz & "/pasta/x2.txt", "2")
+        IO.File.WriteAllText(Servidor.Raiz & "/pasta/x2_com_um_nome_bem_comprido.txt", "2")
         Dim pFTP As FTP = Cliente("", "pasta")
         Dim pNomes = pFTP.ListarFTP().Where(Function(a) a.Nome IsNot Nothing).Select(Function(a) a.Nome).ToList
         Assert.True(pFTP.FlagSucesso)
         Assert.Contains("x1.txt", pNomes)
-        Assert.Contains("x2.txt", pNomes)
+        Assert.Contains("x2_com_um_nome_bem_comprido.txt", pNomes)
         Dim pVazia As FTP = Cliente("", "vazia")
         Assert.Null(pVazia.ListarFTP())
         Assert.True(pVazia.FlagSucesso)
         Assert.Equal("Nenhum arquivo!", pVazia.UltimaMensagem)
+        Dim pSemServidor As FTP = Cliente("")
+        pSemServidor.Servidor = "127.0.0.1:1"
+        Assert.Null(pSemServidor.ListarFTP())
+        Assert.False(pSemServidor.FlagSucesso)
     End Sub
 
     <Fact>
@@ -105,5 +113,9 @@ Public Class FtpTests
         Assert.False(pFTP.FlagSucesso)
         Assert.Null(pFTP.ListarFTP())
         Assert.Equal("Campos obrigatórios faltantes", pFTP.UltimaMensagem)
+        Dim pSemCampos As New FTP With {.Servidor = "127.0.0.1"}
+        pSemCampos.Upload()
+        Assert.Equal("Campos obrigatórios faltantes", pSemCampos.UltimaMensagem)
+        Assert.Null(pSemCampos.ListarFTP())
     End Sub
 End Class

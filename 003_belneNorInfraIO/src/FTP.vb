@@ -81,10 +81,9 @@ Public Class FTP
         End Function
 
         ''' <summary>
-        ''' Nome takes the first 23 characters as they stand, including any padding, and a shorter
-        ''' line is kept whole. Tamanho is the size field of a detailed (LIST) line, and -1 for a
-        ''' bare name line. Data is not touched. On Error Resume Next
-        ''' ignores any error in here.
+        ''' Nome takes the line as it stands. Tamanho is the size field of a detailed (LIST) line,
+        ''' and -1 for a bare name line. Data is not touched. On Error Resume Next ignores any error
+        ''' in here.
         ''' </summary>
         Public Sub AtualizaRegistro(ByVal pdados As String)
             On Error Resume Next
@@ -92,7 +91,7 @@ Public Class FTP
 
             pData = Mid(pdados, 25, 14)
             pLinha = RTrim(LTrim(pdados))
-            pNome = Mid(pdados, 1, 23)
+            pNome = pdados
 
             _Nome = pNome
             _Tamanho = -1
@@ -211,18 +210,17 @@ Public Class FTP
         Return String.Format("FTP://{0}/{1}/", _Servidor, _PathServidor)
     End Function
     ''' <summary>
-    ''' Servidor, Usuario and Senha must all be assigned before any operation. Or evaluates every
-    ''' operand, so if any one of them is Nothing, Trim throws.
+    ''' Servidor, Usuario and Senha must all be filled before any operation. A field never assigned
+    ''' counts as blank.
     ''' </summary>
     Private Function CamposObrigatorios() As Boolean
-        Return Not (_Servidor.Trim = String.Empty Or _Usuario.Trim = String.Empty Or _Senha.Trim = String.Empty)
+        Return Not (Trim(_Servidor) = String.Empty Or Trim(_Usuario) = String.Empty Or Trim(_Senha) = String.Empty)
     End Function
     ''' <summary>
-    ''' Needs all five fields to be non-blank. And also evaluates both sides, so every field must be
-    ''' assigned.
+    ''' Needs all five fields to be non-blank.
     ''' </summary>
     Private Function CamposObrigatoriosArquivo() As Boolean
-        Return Not (_PathLocal.Trim = String.Empty Or _NomeArquivo.Trim = String.Empty) And CamposObrigatorios()
+        Return Not (Trim(_PathLocal) = String.Empty Or Trim(_NomeArquivo) = String.Empty) And CamposObrigatorios()
     End Function
 
     ''' <summary>
@@ -402,10 +400,12 @@ Public Class FTP
             Dim request As System.Net.FtpWebRequest = ConexaoFTP(CaminhoArquivoServidor(), Seguro)
             request.Method = System.Net.WebRequestMethods.Ftp.DownloadFile
 
-            ' The file is handled as text. It is decoded by StreamReader, which defaults to UTF-8,
-            ' and rewritten below in Encoding.Default, the system ANSI code page.
-            Dim listStream As System.IO.StreamReader = New System.IO.StreamReader(request.GetResponse.GetResponseStream())
-            Dim nome As String = listStream.ReadToEnd
+            ' The file's bytes are kept as they come, so binary files and any text encoding are
+            ' saved unchanged. The reply is closed before the local write, which may fail.
+            Dim listStream As System.IO.Stream = request.GetResponse.GetResponseStream()
+            Dim conteudo As New System.IO.MemoryStream()
+            listStream.CopyTo(conteudo)
+            listStream.Close()
 
             Dim pPathServidor As String
             pPathServidor = System.IO.Path.Combine(_Servidor, _PathServidor, _NomeArquivo)
@@ -415,11 +415,7 @@ Public Class FTP
             Dim destino As String = System.IO.Path.Combine(_PathLocal, System.IO.Path.GetFileName(_NomeArquivo))
 
             ' False means an existing local file is overwritten.
-            Dim escritor As New System.IO.StreamWriter(destino, False, System.Text.Encoding.Default)
-
-            escritor.Write(nome)
-            escritor.Close()
-            listStream.Close()
+            My.Computer.FileSystem.WriteAllBytes(destino, conteudo.ToArray, False)
 
         Catch ex As Exception
             _FlagSucesso = False
@@ -451,6 +447,7 @@ Public Class FTP
             ' WebException, which is caught below.
             Dim listStream As System.IO.StreamReader = New System.IO.StreamReader(request.GetResponse.GetResponseStream())
             Dim nome As String = listStream.ReadToEnd
+            listStream.Close()
 
             _FlagSucesso = True
             _UltimaMensagem = "Delete com Sucesso!"
@@ -504,14 +501,14 @@ Public Class FTP
                 Return Nothing
             End If
             passo = 12
-            sLinha = Split(nome, vbCrLf)
+            sLinha = nome.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
 
 
             passo = 13
-            ' Sized for a listing that ends in CRLF. "a\r\nb\r\n" splits into three elements,
-            ' upper bound 2, so the array holds two entries. Blank lines are skipped, and d counts
-            ' the filled entries.
-            Dim pArquivos(sLinha.GetUpperBound(0) - 1) As stArquivo
+            ' One entry for each line, whether lines end in CRLF or LF and whether or not the last
+            ' one does: "a\r\nb\r\n" and "a\nb" both give two entries. Blank lines are skipped, and
+            ' d counts the filled entries.
+            Dim pArquivos(sLinha.GetUpperBound(0)) As stArquivo
             passo = 14
             Dim d As Long = 0
             For Each i As String In sLinha
@@ -533,9 +530,9 @@ Public Class FTP
             Dim pErroDetalhe As String
             Dim pMSG As String
             ' StatusDescription carries the server's reply code and text, and BannerMessage
-            ' carries its greeting.
-            pMSG = CType(ex.Response, System.Net.FtpWebResponse).StatusDescription
-            pErroDetalhe = CType(ex.Response, System.Net.FtpWebResponse).BannerMessage
+            ' carries its greeting. With no reply (no connection), the exception's text is used.
+            pMSG = If(CType(ex.Response, System.Net.FtpWebResponse)?.StatusDescription, ex.Message)
+            pErroDetalhe = CType(ex.Response, System.Net.FtpWebResponse)?.BannerMessage
             _UltimaMensagem = "Passo: " & passo & vbCrLf & "Erro no FTP: " & vbCrLf & pMSG & vbCrLf & pErroDetalhe
             File.WriteConsoleErro("Conexao FTP", "Lista FTP", _UltimaMensagem)
             Return Nothing

@@ -321,8 +321,8 @@ Public Class File
         Dim pRetorno As Boolean = False
         Dim fs As MyServices.FileSystemProxy = My.Computer.FileSystem
         If fs.GetFileInfo(Arquivo1).Length = fs.GetFileInfo(Arquivo2).Length Then
-            Using strArquivo1 As New FileStream(Arquivo1, FileMode.Open),
-                strArquivo2 As New FileStream(Arquivo2, FileMode.Open)
+            Using strArquivo1 As New FileStream(Arquivo1, FileMode.Open, FileAccess.Read, FileShare.ReadWrite),
+                strArquivo2 As New FileStream(Arquivo2, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
                 Dim intByte1 As Integer = strArquivo1.ReadByte()
                 Dim intByte2 As Integer = strArquivo2.ReadByte()

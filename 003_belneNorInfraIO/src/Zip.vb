@@ -29,9 +29,9 @@ Public Class Zip
 
         '' Se o local de destino existir os arquivos são removidos
         If My.Computer.FileSystem.DirectoryExists(extractPath) = True Then
-            ' Only files directly inside extractPath are removed, because ExtractToDirectory
+            ' Files in extractPath and its subfolders are removed, because ExtractToDirectory
             ' throws when a file it would write already exists.
-            For Each _file In My.Computer.FileSystem.GetFiles(extractPath)
+            For Each _file In My.Computer.FileSystem.GetFiles(extractPath, FileIO.SearchOption.SearchAllSubDirectories)
                 My.Computer.FileSystem.DeleteFile(_file)
             Next
         End If
@@ -50,7 +50,8 @@ Public Class Zip
         Using archive As ZipArchive = ZipFile.OpenRead(zipPath)
             For Each entry As ZipArchiveEntry In archive.Entries
                 If entry.FullName.EndsWith(".txt", StringComparison.OrdinalIgnoreCase) Then
-                    ' Existing files are overwritten, and the target folder must already exist.
+                    ' Existing files are overwritten, and missing target folders are created.
+                    Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(extractPath, entry.FullName)))
                     entry.ExtractToFile(Path.Combine(extractPath, entry.FullName), True)
                 End If
             Next
