@@ -2,7 +2,7 @@ Imports belneNor.Infra.Common
 Imports belneNor.Infra.IO
 ''' <summary>
 ''' Wraps the remote scheduling service for booking calls. Each method builds its own client, so no
-''' channel state is shared between calls.
+''' channel state is shared between calls, and aborts it when done, so no channel stays open.
 ''' </summary>
 Public Class Agendamento
 
@@ -23,6 +23,8 @@ Public Class Agendamento
             ' Any exception, including timeouts and transport errors, comes back as a failed
             ' status carrying its message instead of being thrown.
             StatusRetorno = New StatusRetornoTrace(False, ex.Message)
+        Finally
+            Agendamento.Abort()
         End Try
         Return StatusRetorno
 
@@ -40,6 +42,8 @@ Public Class Agendamento
 
         Catch ex As Exception
             StatusRetorno = New StatusRetornoTrace(False, ex.Message)
+        Finally
+            Agendamento.Abort()
         End Try
         Return StatusRetorno
 
@@ -57,13 +61,15 @@ Public Class Agendamento
 
         Catch ex As Exception
             StatusRetorno = New StatusRetornoTrace(False, ex.Message)
+        Finally
+            Agendamento.Abort()
         End Try
         Return StatusRetorno
 
     End Function
 
     ''' <summary>
-    ''' Unlike the other methods, this one has no Try, so service and connection exceptions reach
+    ''' Unlike the other methods, this one has no Catch, so service and connection exceptions reach
     ''' the caller.
     ''' </summary>
     Public Function BuscaAgendamentoSalvo(Container As String, CNPJTransportadora As String) As StatusRetornoTrace
@@ -72,7 +78,11 @@ Public Class Agendamento
         Dim Agendamento As New agPreAgendamento
         Dim Token As New Infra.Validacao.Token
 
-        Return (WS.BuscaAgendamentoSalvo(Container, CNPJTransportadora, Token.TK))
+        Try
+            Return (WS.BuscaAgendamentoSalvo(Container, CNPJTransportadora, Token.TK))
+        Finally
+            WS.Abort()
+        End Try
 
     End Function
 
@@ -88,6 +98,8 @@ Public Class Agendamento
 
         Catch ex As Exception
             StatusRetorno = New StatusRetornoTrace(False, ex.Message)
+        Finally
+            Agendamento.Abort()
         End Try
         Return StatusRetorno
 
@@ -105,6 +117,8 @@ Public Class Agendamento
 
         Catch ex As Exception
             StatusRetorno = New StatusRetornoTrace(False, ex.Message)
+        Finally
+            Agendamento.Abort()
         End Try
         Return StatusRetorno
 
@@ -131,6 +145,8 @@ Public Class Agendamento
         Catch ex As Exception
             Faixa.FlagSucesso = False
             Faixa.Mensagem = ex.Message
+        Finally
+            ws.Abort()
         End Try
 
         Return Faixa
@@ -154,6 +170,8 @@ Public Class Agendamento
         Catch ex As Exception
             SR.FlagSucesso = False
             SR.Mensagem = ex.Message
+        Finally
+            WS.Abort()
         End Try
 
         Return SR
@@ -176,6 +194,8 @@ Public Class Agendamento
         Catch ex As Exception
             SR.FlagSucesso = False
             SR.Mensagem = ex.Message
+        Finally
+            WS.Abort()
         End Try
 
         Return SR
@@ -201,6 +221,8 @@ Public Class Agendamento
 
         Catch ex As Exception
             Return ""
+        Finally
+            WS.Abort()
         End Try
     End Function
 

@@ -21,6 +21,8 @@ Public Class Depot
         Catch ex As Exception
             Deposito.FlagSucesso = False
             Deposito.Mensagem = ex.Message
+        Finally
+            Agendamento.Abort()
         End Try
 
         Return Deposito
@@ -28,22 +30,30 @@ Public Class Depot
     End Function
 
     ''' <summary>
-    ''' ListaDeposito and ListaPortos have no Try, so any service or connection failure is thrown to
-    ''' the caller.
+    ''' ListaDeposito and ListaPortos have no Catch, so any service or connection failure is thrown
+    ''' to the caller. Each aborts its client when done.
     ''' </summary>
     Public Function ListaDeposito(Armador As String, Porto As String) As agListDeposito
         Dim Agendamento As New WSAgenda.AgendamentoClient
         Dim Token As New Infra.Validacao.Token
-        Dim retorno As New agListDeposito(Agendamento.BuscaDepositos(Armador, Porto, Token.TK))
-        Return retorno
+        Try
+            Dim retorno As New agListDeposito(Agendamento.BuscaDepositos(Armador, Porto, Token.TK))
+            Return retorno
+        Finally
+            Agendamento.Abort()
+        End Try
     End Function
 
     Public Function ListaPortos(Armador As String) As agListPorto
         Dim Agendamento As New WSAgenda.AgendamentoClient
         Dim Token As New Infra.Validacao.Token
         ' BuscaPortos returns JSON text, which is deserialized here into agListPorto.
-        Dim retorno As agListPorto = JsonNT.DeserializeClass(Agendamento.BuscaPortos(Armador, Token.TK), GetType(agListPorto))
-        Return retorno
+        Try
+            Dim retorno As agListPorto = JsonNT.DeserializeClass(Agendamento.BuscaPortos(Armador, Token.TK), GetType(agListPorto))
+            Return retorno
+        Finally
+            Agendamento.Abort()
+        End Try
     End Function
 
     ''' <summary>
@@ -51,7 +61,11 @@ Public Class Depot
     ''' </summary>
     Public Sub IniciaConexao()
         Dim Agendamento As New WSAgenda.AgendamentoClient
-        Agendamento.DoWork()
+        Try
+            Agendamento.DoWork()
+        Finally
+            Agendamento.Abort()
+        End Try
     End Sub
 
 End Class
