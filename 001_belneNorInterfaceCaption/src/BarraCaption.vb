@@ -12,11 +12,11 @@ Public Class BarraCaption
     ''' The press point is in the pressed control's own coordinates, so dragging works from the bar,
     ''' the icon or the caption label.
     ''' </summary>
-    Private Sub Form_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown, picIcone.MouseDown, lblCaption.MouseDown
+    Private Sub BarraCaption_MouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown, picIcone.MouseDown, lblCaption.MouseDown
         lPos_X = e.X
         lPos_Y = e.Y
     End Sub
-    Private Sub Form_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove, picIcone.MouseMove, lblCaption.MouseMove
+    Private Sub BarraCaption_MouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseMove, picIcone.MouseMove, lblCaption.MouseMove
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Moving the form by the cursor's shift keeps the grab point under the cursor.
             ParentForm.Left -= (lPos_X - e.X)
@@ -24,13 +24,13 @@ Public Class BarraCaption
             ' Only right and bottom are limited, so at least half the form stays on screen; e.g.
             ' screen width 1920 and form width 400 allow Left up to 1720.
             If ParentForm.Left > My.Computer.Screen.Bounds.Width - ParentForm.Width / 2 Then
-                ' Same as lPos_X = e.X; rebases the grab point after clamping.
-                lPos_X -= (lPos_X - e.X)
+                ' Rebases the grab point after clamping.
+                lPos_X = e.X
                 ParentForm.Left = My.Computer.Screen.Bounds.Width - ParentForm.Width / 2
 
             End If
             If ParentForm.Top > My.Computer.Screen.Bounds.Height - ParentForm.Height / 2 Then
-                lPos_Y -= (lPos_Y - e.Y)
+                lPos_Y = e.Y
                 ParentForm.Top = My.Computer.Screen.Bounds.Height - ParentForm.Height / 2
 
             End If
@@ -79,8 +79,8 @@ Public Class BarraCaption
             btnMinimizar.Visible = value
         End Set
     End Property
-    Private Sub BarraSuperior_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' Setting Tag also loads each button's image from resources, and bnt_Click picks the
+    Private Sub BarraCaption_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        ' Setting Tag also loads each button's image from resources, and btn_Click picks the
         ' action by these strings.
         btnClose.Tag = "Close"
         btnMinimizar.Tag = "Min"
@@ -91,7 +91,7 @@ Public Class BarraCaption
     End Sub
 
 
-    Private Sub bnt_Click(sender As Object, e As EventArgs) Handles btnClose.Click, btnMinimizar.Click
+    Private Sub btn_Click(sender As Object, e As EventArgs) Handles btnClose.Click, btnMinimizar.Click
         Select Case sender.tag
             Case "Close"
                 ParentForm.Close()
