@@ -119,8 +119,6 @@ Imports System.Runtime.Serialization
     ''' so a failing parse propagates out of the constructor.
     ''' </summary>
     Private Sub CarregaJson(JSON As String)
-
-        Dim Retorno As New agPreAgendamentoTMS()
         Dim Agendamento As agPreAgendamentoTMS = IO.Json.DeserializeClass(JSON, GetType(agPreAgendamentoTMS))
         _ID = Agendamento.ID
         _APPUSER = Agendamento.APPUSER
@@ -129,7 +127,6 @@ Imports System.Runtime.Serialization
         _MotoristaCPF = Agendamento.MotoristaCPF
         _MotoristaNome = Agendamento.MotoristaNome
         _Placa = Agendamento.Placa
-        Agendamento = Nothing
     End Sub
 
     ''' <summary>

@@ -160,12 +160,10 @@ Imports System.Runtime.Serialization
     Private Function MontaFeriados(pFeriados As KeyValuePair(Of String, Object)()) As agFeriado
         _Feriados = New agFeriado()
         For Each item As KeyValuePair(Of String, Object) In pFeriados
-            Dim Horario(1) As String
-
             ' A key without "/" throws here, since the loop has no handler of its own.
-            Horario = Split(item.Key.ToString, "/")
-            _Feriados.Mes(Horario(1)).Dias(Horario(0)).Feriado = True
-            _Feriados.Mes(Horario(1)).Dias(Horario(0)).Descricao = item.Value.ToString
+            Dim DiaMes() As String = Split(item.Key, "/")
+            _Feriados.Mes(DiaMes(1)).Dias(DiaMes(0)).Feriado = True
+            _Feriados.Mes(DiaMes(1)).Dias(DiaMes(0)).Descricao = item.Value.ToString
         Next
         Return _Feriados
     End Function
@@ -400,10 +398,7 @@ Imports System.Runtime.Serialization
     ''' constructor cannot replace itself. Derived values are recomputed on read.
     ''' </summary>
     Public Sub New(Json As String)
-        Dim x As agDeposito
-        x = New agDeposito()
-
-        x = Json.DeserializeClass(GetType(agDeposito))
+        Dim x As agDeposito = Json.DeserializeClass(GetType(agDeposito))
 
         _Aberto = x.Aberto
         ' Read from the text form, since Acessado cannot be read.
@@ -420,7 +415,6 @@ Imports System.Runtime.Serialization
         _HorariosValido = x.Horarios IsNot Nothing
         _DepositoValido = x.DepositoValido
         _Cliente = x.Cliente
-        x = Nothing
     End Sub
     ''' <summary>
     ''' JSON text of this record.

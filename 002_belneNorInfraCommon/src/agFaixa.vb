@@ -17,7 +17,6 @@ Public Class agFaixa
         _FlagSucesso = x.FlagSucesso
         _Mensagem = x.Mensagem
         _Faixas = x.Faixas
-        x = Nothing
     End Sub
 
     Private _FlagSucesso As Boolean

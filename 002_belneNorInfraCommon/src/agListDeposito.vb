@@ -11,7 +11,6 @@ Public Class agListDeposito
     Public Sub New(Json As String)
         Dim x As agListDeposito = Json.DeserializeClass(GetType(agListDeposito))
         _Depositos = x.Depositos
-        x = Nothing
     End Sub
 
     Private _Depositos As Dictionary(Of String, String)

@@ -13,16 +13,12 @@ Public Class agMotorista
     ''' itself.
     ''' </summary>
     Public Sub New(Motorista As String)
-        Dim x As agMotorista
-        x = New agMotorista()
-
-        x = Motorista.DeserializeClass(GetType(agMotorista))
+        Dim x As agMotorista = Motorista.DeserializeClass(GetType(agMotorista))
 
         _Nome = x.Nome
         _CPF = x.CPF
         _Ativo = x.Ativo
         _ID = x.ID
-        x = Nothing
     End Sub
 
     ''' <summary>

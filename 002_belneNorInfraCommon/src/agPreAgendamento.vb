@@ -47,7 +47,6 @@ Imports belneNor.Infra.IO
     ''' when null, but the Status and Location getters do not coalesce and may stay Nothing.
     ''' </summary>
     Public Sub New(Json As String)
-        Dim Retorno As New agPreAgendamento()
         Dim Agendamento As agPreAgendamento = IO.Json.DeserializeClass(Json, GetType(agPreAgendamento))
         _BL = Agendamento.BL
         _CNPJArmador = Agendamento.CNPJArmador
@@ -74,7 +73,6 @@ Imports belneNor.Infra.IO
         _IDAGE = Agendamento.IDAGE
         _Status = Agendamento.Status
         _Location = Agendamento.Location
-        Agendamento = Nothing
     End Sub
 
     ''' <summary>
