@@ -87,13 +87,9 @@ Public Class FTP
         ''' </summary>
         Public Sub AtualizaRegistro(ByVal pdados As String)
             On Error Resume Next
-            Dim pData, pLinha, pNome As String
+            Dim pLinha As String = Trim(pdados)
 
-            pData = Mid(pdados, 25, 14)
-            pLinha = RTrim(LTrim(pdados))
-            pNome = pdados
-
-            _Nome = pNome
+            _Nome = pdados
             _Tamanho = -1
             ' A detailed line reads: permissions, links, owner, group, size, date (three fields), name.
             Dim pCampos() As String = pLinha.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
@@ -446,7 +442,7 @@ Public Class FTP
             ' GetResponse sends the delete command. An error reply from the server raises
             ' WebException, which is caught below.
             Dim listStream As System.IO.StreamReader = New System.IO.StreamReader(request.GetResponse.GetResponseStream())
-            Dim nome As String = listStream.ReadToEnd
+            listStream.ReadToEnd()
             listStream.Close()
 
             _FlagSucesso = True
@@ -489,19 +485,19 @@ Public Class FTP
             passo = 7
             Dim listStream As System.IO.StreamReader = New System.IO.StreamReader(request.GetResponse.GetResponseStream())
             passo = 8
-            Dim nome As String = listStream.ReadToEnd
+            Dim listagem As String = listStream.ReadToEnd
             passo = 9
             listStream.Close()
             passo = 10
             Dim sLinha() As String
             _FlagSucesso = True
-            If nome.Trim = String.Empty Then
+            If listagem.Trim = String.Empty Then
                 passo = 11
                 _UltimaMensagem = "Nenhum arquivo!"
                 Return Nothing
             End If
             passo = 12
-            sLinha = nome.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            sLinha = listagem.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
 
 
             passo = 13
@@ -566,18 +562,18 @@ Public Class FTP
             request.Method = System.Net.WebRequestMethods.Ftp.ListDirectoryDetails
 
             Dim listStream As System.IO.StreamReader = New System.IO.StreamReader(request.GetResponse.GetResponseStream())
-            Dim nome As String = listStream.ReadToEnd
+            Dim listagem As String = listStream.ReadToEnd
             listStream.Close()
 
             Dim pArquivoServidor As stArquivo
 
             pArquivoServidor = New stArquivo
-            pArquivoServidor.AtualizaRegistro(nome)
+            pArquivoServidor.AtualizaRegistro(listagem)
 
             ' If the local file is missing this throws, and the Catch turns that into False.
-            Dim pTamanhoFTP As Long = CLng(My.Computer.FileSystem.GetFileInfo(Me.CaminhoArquivoLocal()).Length)
+            Dim pTamanhoLocal As Long = My.Computer.FileSystem.GetFileInfo(Me.CaminhoArquivoLocal()).Length
 
-            pTudoCerto = (pTamanhoFTP = pArquivoServidor.Tamanho)
+            pTudoCerto = (pTamanhoLocal = pArquivoServidor.Tamanho)
 
         Catch ex As Exception
             pTudoCerto = False

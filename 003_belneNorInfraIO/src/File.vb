@@ -184,11 +184,9 @@ Public Class File
     ''' </summary>
     Public Shared Function MoveArquivo(ShowDialogs As Boolean, pOrigem As String, Destino As String) As Boolean
         MoveArquivo = True
-        Dim Dialogs As FileIO.UIOption
-        Dialogs = FileIO.UIOption.AllDialogs
         Try
             If ShowDialogs Then
-                My.Computer.FileSystem.MoveFile(pOrigem, Destino, Dialogs)
+                My.Computer.FileSystem.MoveFile(pOrigem, Destino, FileIO.UIOption.AllDialogs)
             Else
                 Return MoveArquivo(pOrigem, Destino, True)
             End If
@@ -248,7 +246,7 @@ Public Class File
         End Try
     End Function
 #End Region
-#Region "Arquvos"
+#Region "Arquivos"
 
     ''' <summary>
     ''' Always replaces existing content.
@@ -338,7 +336,6 @@ Public Class File
                 Loop
             End Using
         End If
-        fs = Nothing
         Return pRetorno
     End Function
 

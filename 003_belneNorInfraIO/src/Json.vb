@@ -26,11 +26,8 @@ Public Class Json
 
         Try
             Dim JavaScript As New JavaScriptSerializer()
-            Dim Retorno As Object
 
-            Retorno = JavaScript.Deserialize(Json, Classe)
-
-            DeserializeClass = Retorno
+            DeserializeClass = JavaScript.Deserialize(Json, Classe)
         Catch ex As Exception
             DeserializeClass = Nothing
         End Try
@@ -41,12 +38,9 @@ Public Class Json
 
         Try
             Dim JavaScript As New JavaScriptSerializer()
-            Dim Retorno As Object
 
-            Retorno = JavaScript.DeserializeObject(Json)
-
-            DeserializeObject = Retorno
-        Catch Exec As Exception
+            DeserializeObject = JavaScript.DeserializeObject(Json)
+        Catch ex As Exception
             DeserializeObject = Nothing
         End Try
 

@@ -89,7 +89,7 @@ Public Class Zip
             Using arch As ZipArchive = New ZipArchive(zip2, ZipArchiveMode.Update) ' Use update so that we can add an item
                 ' Each run adds another Foto.jpg entry, and this throws if the source photo is
                 ' missing.
-                ZipFileExtensions.CreateEntryFromFile(arch, "D:\Homologacao\TesteZIP\foto.jpg", "Foto.jpg")
+                arch.CreateEntryFromFile("D:\Homologacao\TesteZIP\foto.jpg", "Foto.jpg")
             End Using
         End Using
     End Sub
