@@ -75,11 +75,10 @@ Public Class Agendamento
     Public Function BuscaAgendamentoSalvo(Container As String, CNPJTransportadora As String) As StatusRetornoTrace
 
         Dim WS As New WSAgenda.AgendamentoClient
-        Dim Agendamento As New agPreAgendamento
         Dim Token As New Infra.Validacao.Token
 
         Try
-            Return (WS.BuscaAgendamentoSalvo(Container, CNPJTransportadora, Token.TK))
+            Return WS.BuscaAgendamentoSalvo(Container, CNPJTransportadora, Token.TK)
         Finally
             WS.Abort()
         End Try
@@ -165,7 +164,7 @@ Public Class Agendamento
 
             ' The service's StatusRetorno replaces SR as it is. The initial SR is only what the
             ' Catch marks as failed if the call never returns.
-            SR = (WS.ListaCPFMotorista(Transp_CNPJ, obj))
+            SR = WS.ListaCPFMotorista(Transp_CNPJ, obj)
 
         Catch ex As Exception
             SR.FlagSucesso = False
@@ -189,7 +188,7 @@ Public Class Agendamento
                 Throw New Exception("Authentication Failed")
             End If
 
-            SR = (WS.ListaAgendamentoTransp(Transp_CNPJ, obj))
+            SR = WS.ListaAgendamentoTransp(Transp_CNPJ, obj)
 
         Catch ex As Exception
             SR.FlagSucesso = False
@@ -217,7 +216,7 @@ Public Class Agendamento
                 Throw New Exception("Authentication Failed")
             End If
 
-            Return (WS.BuscaMotorista(CPF, obj))
+            Return WS.BuscaMotorista(CPF, obj)
 
         Catch ex As Exception
             Return ""

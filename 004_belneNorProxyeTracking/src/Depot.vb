@@ -37,8 +37,7 @@ Public Class Depot
         Dim Agendamento As New WSAgenda.AgendamentoClient
         Dim Token As New Infra.Validacao.Token
         Try
-            Dim retorno As New agListDeposito(Agendamento.BuscaDepositos(Armador, Porto, Token.TK))
-            Return retorno
+            Return New agListDeposito(Agendamento.BuscaDepositos(Armador, Porto, Token.TK))
         Finally
             Agendamento.Abort()
         End Try
@@ -49,8 +48,7 @@ Public Class Depot
         Dim Token As New Infra.Validacao.Token
         ' BuscaPortos returns JSON text, which is deserialized here into agListPorto.
         Try
-            Dim retorno As agListPorto = JsonNT.DeserializeClass(Agendamento.BuscaPortos(Armador, Token.TK), GetType(agListPorto))
-            Return retorno
+            Return JsonNT.DeserializeClass(Agendamento.BuscaPortos(Armador, Token.TK), GetType(agListPorto))
         Finally
             Agendamento.Abort()
         End Try
